@@ -10,7 +10,10 @@ Public NotInheritable Class MainPage
 
     Public Sub New()
         InitializeComponent()
-
+        '制限時間の選択肢（秒）
+        ComboBox1.Items.Add(30)
+        ComboBox1.Items.Add(60)
+        ComboBox1.Items.Add(90)
 
     End Sub
 
@@ -49,9 +52,8 @@ Public NotInheritable Class MainPage
         Next
 
         For j As Integer = 1 To 30
-            ' Next excludes its upper bound, so x runs from j to 29; at j = 30 Next(30, 30)
-            ' returns 30.
-            x = Rnd.Next(j, 30)
+            ' Next excludes its upper bound, so x runs from j to 30.
+            x = Rnd.Next(j, 31)
             y = list(x)
             list(x) = list(j)
             list(j) = y
@@ -94,6 +96,16 @@ Public NotInheritable Class MainPage
         End Try
     End Sub
 
+    ''' <summary>
+    ''' 制限時間が選ばれたら秒数を設定してスタートできるようにする。
+    ''' </summary>
+    Private Sub ComboBox1_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles ComboBox1.SelectionChanged
+        If ComboBox1.SelectedIndex = -1 Then Exit Sub
+        mySecond = ComboBox1.SelectedItem
+        _second = mySecond
+        StartButton.IsEnabled = True
+    End Sub
+
     Private Sub StartButton_Click(sender As Object, e As RoutedEventArgs) Handles StartButton.Click
         messageTextBlock.Visibility = Windows.UI.Xaml.Visibility.Collapsed
 
@@ -112,13 +124,13 @@ Public NotInheritable Class MainPage
 
     '毎秒自動で実行される処理
     Private Sub myTimer_Tick()
-        If myCount > mySecond OrElse
-            Not no.Equals(dummyTextBox.Text) Then
+        If myCount > mySecond AndAlso
+            no.Equals(30) Then
             EndMessage()
             _second = 0
             timeTextBlock.Text = "残り" & _second & "秒"
 
-        ElseIf myCount > mySecond AndAlso Not no.Equals(dummyTextBox.Text) Then
+        ElseIf myCount > mySecond AndAlso Not no.Equals(30) Then
             _second = 0
             timeTextBlock.Text = "残り" & _second & "秒"
             FalseMessage()

@@ -188,6 +188,7 @@ Public NotInheritable Class MainPage
 
         Dim synthesizer As SpeechSynthesizer = New SpeechSynthesizer()
         Dim stream As SpeechSynthesisStream = Await synthesizer.SynthesizeTextToStreamAsync(readingText)
+        synthesizer.Dispose()
         ssMediaElement.SetSource(stream, stream.ContentType)
         ssMediaElement.Play()
     End Function

@@ -12,6 +12,12 @@ Namespace Global.Windows.Media.SpeechSynthesis
     End Class
 
     Public Class SpeechSynthesizer
+        Implements IDisposable
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            ' Nothing is held between calls.
+        End Sub
+
         Public Async Function SynthesizeTextToStreamAsync(text As String) As Task(Of SpeechSynthesisStream)
             Dim espeak = Process.Start(New ProcessStartInfo("espeak-ng", "-v ja --stdout """ & text & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
             Dim stream As New SpeechSynthesisStream()

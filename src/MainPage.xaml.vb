@@ -28,8 +28,6 @@ Public NotInheritable Class MainPage
     Dim _second As Integer = 0
     'タイマー変数
     Dim myTimer As DispatcherTimer
-    'ユーザーの入力のフラグ
-    Dim flagNo As Integer
     '読み上げ
     Dim readingText As String
 
@@ -77,16 +75,15 @@ Public NotInheritable Class MainPage
             ' no is advanced first and rolled back on a wrong tap, so it always holds the last
             ' correct number.
             no = no + 1
-            flagNo = no
 
-            If (CType(GridView1.SelectedItem, RandomInfo).乱数) = no Then
-                dummyTextBox.Text = CStr(flagNo)
+            If CType(GridView1.SelectedItem, RandomInfo).乱数 = no Then
+                dummyTextBox.Text = CStr(no)
             Else
                 MediaElement1.Play()
                 no = no - 1
             End If
 
-            If myCount <= mySecond AndAlso CType(GridView1.SelectedItem, RandomInfo).乱数 = "30" AndAlso no = 30 Then
+            If myCount <= mySecond AndAlso CType(GridView1.SelectedItem, RandomInfo).乱数 = 30 AndAlso no = 30 Then
                 EndMessage()
                 _second = 0
             End If
@@ -184,13 +181,11 @@ Public NotInheritable Class MainPage
         ComboBox1.SelectedIndex = -1
     End Sub
     Private Async Function taltetixVoice() As Task
-        Dim ssMediaElement As MediaElement = taltetixMediaElement
-
         Dim synthesizer As SpeechSynthesizer = New SpeechSynthesizer()
         Dim stream As SpeechSynthesisStream = Await synthesizer.SynthesizeTextToStreamAsync(readingText)
         synthesizer.Dispose()
-        ssMediaElement.SetSource(stream, stream.ContentType)
-        ssMediaElement.Play()
+        taltetixMediaElement.SetSource(stream, stream.ContentType)
+        taltetixMediaElement.Play()
     End Function
 
 End Class

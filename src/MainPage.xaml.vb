@@ -77,7 +77,7 @@ Public NotInheritable Class MainPage
             no = no + 1
 
             If CType(GridView1.SelectedItem, RandomInfo).乱数 = no Then
-                dummyTextBox.Text = CStr(no)
+                correctNoTextBox.Text = CStr(no)
             Else
                 MediaElement1.Play()
                 no = no - 1
@@ -138,9 +138,9 @@ Public NotInheritable Class MainPage
 
             myCount = myCount + 1
 
-            dummy2.Text = "myCount=" & myCount
-            dummy3.Text = "no=" & no
-            dummy4.Text = "mySecond=" & mySecond
+            myCountTextBox.Text = "myCount=" & myCount
+            noTextBox.Text = "no=" & no
+            mySecondTextBox.Text = "mySecond=" & mySecond
         End If
     End Sub
 
@@ -159,7 +159,7 @@ Public NotInheritable Class MainPage
 
         _second = 0
         timeTextBlock.Text = "残り" & _second & "秒"
-        dummyTextBox.Text = String.Empty
+        correctNoTextBox.Text = String.Empty
 
         ComboBox1.SelectedIndex = -1
     End Sub
@@ -176,7 +176,7 @@ Public NotInheritable Class MainPage
 
         _second = 0
         timeTextBlock.Text = "残り" & _second & "秒"
-        dummyTextBox.Text = String.Empty
+        correctNoTextBox.Text = String.Empty
 
         ComboBox1.SelectedIndex = -1
     End Sub

@@ -5,10 +5,10 @@ Partial Class MainPage
     Friend WithEvents timeTextBlock As TextBlock
     Friend WithEvents messageTextBlock As TextBlock
     Friend WithEvents GridView1 As GridView
-    Friend WithEvents dummyTextBox As TextBox
-    Friend WithEvents dummy2 As TextBox
-    Friend WithEvents dummy3 As TextBox
-    Friend WithEvents dummy4 As TextBox
+    Friend WithEvents correctNoTextBox As TextBox
+    Friend WithEvents myCountTextBox As TextBox
+    Friend WithEvents noTextBox As TextBox
+    Friend WithEvents mySecondTextBox As TextBox
     Friend WithEvents MediaElement1 As MediaElement
     Friend WithEvents taltetixMediaElement As MediaElement
 

@@ -44,11 +44,11 @@ Public Class MainPageTests
         Assert.Equal(Enumerable.Range(1, 30), Tiles(page).Select(Function(t) CInt(t.Text)).OrderBy(Function(n) n))
         Tap(page, 1)
         Tap(page, 3)
-        Assert.Equal("1", page.dummyTextBox.Text)
+        Assert.Equal("1", page.correctNoTextBox.Text)
         For number = 2 To 30
             Tap(page, number)
         Next
-        Assert.Equal("30", page.dummyTextBox.Text)
+        Assert.Equal("30", page.correctNoTextBox.Text)
         WaitFor(Function() page.messageTextBlock.Text = "おめでとうございます！", 20)
         Assert.Empty(Tiles(page))
         Assert.True(page.taltetixMediaElement.Stream.Length > 10000)
